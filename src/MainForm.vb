@@ -10,6 +10,7 @@ Imports FunkcjePomocnicze
 ''' pole display over a serial port.
 ''' </summary>
 Friend Class MainForm
+    Implements IWyswietlacz
     Dim SciezkaPliku As String = ""
     Dim NazwaPliku As String = ""
     Dim KatalogPliku As String = ""
@@ -168,7 +169,7 @@ koniec:
     End Sub
 
 
-    Sub WyswietlTowar(ByVal nazwaTowaru As String, ByVal jednostka As String, ByVal cena As Double, ByVal wartosc As Double, ByVal ilosc As Double, ByVal dokRazem As Double)
+    Sub WyswietlTowar(ByVal nazwaTowaru As String, ByVal jednostka As String, ByVal cena As Double, ByVal wartosc As Double, ByVal ilosc As Double, ByVal dokRazem As Double) Implements IWyswietlacz.WyswietlTowar
         Select Case TypWyswietlacza
             Case TypWyswietlaczaEnum.PT_CD7220
                 WyswietlTowar_cd7220(nazwaTowaru, jednostka, cena, wartosc, ilosc)
@@ -190,7 +191,7 @@ koniec:
 
     End Sub
 
-    Sub WyswietlReszte(ByVal Reszta As Double, ByVal wartosc As Double)
+    Sub WyswietlReszte(ByVal Reszta As Double, ByVal wartosc As Double) Implements IWyswietlacz.WyswietlReszte
         Select Case TypWyswietlacza
             Case TypWyswietlaczaEnum.PT_CD7220
                 WyswietlReszte_cd7220(Reszta, wartosc)

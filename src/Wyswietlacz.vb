@@ -133,3 +133,90 @@ Public Class VD1220
     Return pTekst.KonwersjaZnakow(wyrazy, TypKonwersji, "", "ŚŹśźŁĄŻłążĆĘŃÓćęńó")
   End Function
 End Class
+
+''' <summary>
+''' PT CD7220, 2 x 20. It speaks the CD5220 command set: ESC @ initialise (sent by OpenPort),
+''' 0x0C clear and 0x0B cursor home (Czysc), ESC Q A text CR upper line, ESC Q D text CR upper line
+''' scrolling, ESC Q B text CR lower line. Opening, initialising, clearing and the character
+''' conversion are VD1220's; only the two line commands differ.
+''' </summary>
+Public Class cd7220
+  Inherits VD1220
+
+  Public Shadows Function WyslijLinie1(ByVal str As String, ByVal przewijaj As Boolean) As Boolean
+    If Not (Me.IsOpen()) Then Return False
+    Me.Write(Chr(27) + "Q" + If(przewijaj, "D", "A") + ZnakiPolskie(str) + Chr(13))
+    Return True
+  End Function
+
+  Public Shadows Function WyslijLinie2(ByVal str As String) As Boolean
+    If Not (Me.IsOpen()) Then Return False
+    Me.Write(Chr(27) + "QB" + ZnakiPolskie(str) + Chr(13))
+    Return True
+  End Function
+End Class
+
+''' <summary>
+''' Aclas CD 5240, 2 x 20, speaks the same CD5220 command set as cd7220.
+''' </summary>
+Public Class AclassCD5240
+  Inherits cd7220
+End Class
+
+''' <summary>
+''' Aclas CD 8, 2 x 16. Opens as WyswietlaczElzab does. WyslijLinie sends 0x0C clear, then both
+''' lines as one 32-character text, which the display wraps at column 16.
+''' </summary>
+Public Class AclasCD8
+  Inherits WyswietlaczElzab
+
+  Public Overloads Function WyslijLinie(ByVal str As String) As Boolean
+    If Not (Me.IsOpen()) Then Return False
+    Me.Write(ChrW(12) & str)
+    Return True
+  End Function
+End Class
+
+''' <summary>
+''' Posnet POS, 4 x 20, in two layouts chosen by Wariant2. Each line is sent as ESC/POS's US $ x y,
+''' which moves the cursor to column x of line y, then the text padded to 20.
+''' </summary>
+Public Class PosnetPOS
+  Inherits SerialPort
+  Private ReadOnly _Wariant2 As Boolean
+
+  Public Sub New(ByVal Wariant2 As Boolean)
+    _Wariant2 = Wariant2
+  End Sub
+
+  Public ReadOnly Property Wariant2() As Boolean
+    Get
+      Return _Wariant2
+    End Get
+  End Property
+
+  ''' <summary>
+  ''' The port keeps SerialPort's own 8 data bits, no parity and one stop bit.
+  ''' </summary>
+  Public Function OpenPort(ByVal NrPortu As Byte, ByVal predkosc As Integer) As Boolean
+    Try
+      Me.BaudRate = predkosc
+      Me.PortName = "COM" & NrPortu
+      Me.Encoding = System.Text.Encoding.Default
+      Me.Open()
+      Return Me.IsOpen()
+    Catch ex As Exception
+      Return False
+    End Try
+  End Function
+
+  Public Sub Rozlacz()
+    If (Me.IsOpen()) Then Me.Close()
+  End Sub
+
+  Public Function WyslijLinie(ByVal str As String, ByVal NrLinii As Integer) As Boolean
+    If Not (Me.IsOpen()) Then Return False
+    Me.Write(ChrW(31) & "$" & ChrW(1) & ChrW(NrLinii) & str.PadRight(20))
+    Return True
+  End Function
+End Class
