@@ -118,6 +118,9 @@ Friend Class MainForm
             If KatalogPliku.Length = 0 Then KatalogPliku = My.Application.Info.DirectoryPath
 
             If System.IO.Directory.Exists(KatalogPliku) Then
+                ' The designer starts the watcher; Mono's keeps the filter it started with, so it
+                ' is stopped here and started again below with the new path and filter.
+                FileSystemWatcher1.EnableRaisingEvents = False
                 FileSystemWatcher1.Path = KatalogPliku
                 FileSystemWatcher1.Filter = NazwaPliku
                 FileSystemWatcher1.EnableRaisingEvents = True
