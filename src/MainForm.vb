@@ -628,7 +628,7 @@ koniec:
             End If
 
         Catch ex As Exception
-            If FP.LogSerwis Then FP.ZapiszLogApp("WyswietlTowar_AclasCD5240", ex.ToString)
+            If FP.LogSerwis Then FP.ZapiszLogApp("WyswietlTowar_VD1220", ex.ToString)
             WypiszBlad("Wystąpił błąd: " & ex.Message)
             Try
                 dev.Rozlacz()
@@ -658,7 +658,7 @@ koniec:
 
             End If
         Catch ex As Exception
-            If FP.LogSerwis Then FP.ZapiszLogApp("WyswietlReszte_AclasCD5240", ex.ToString)
+            If FP.LogSerwis Then FP.ZapiszLogApp("WyswietlReszte_VD1220", ex.ToString)
             WypiszBlad("Wystąpił błąd: " & ex.Message)
             Try
                 dev.Rozlacz()

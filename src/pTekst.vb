@@ -95,7 +95,7 @@ Public Module pTekst
                         If i > 0 Then
                             pRozdziel = Mid(Wyraz, po + przes, i - po - przes)
                         Else
-                            pRozdziel = Mid(Wyraz, po + Len(pRozdziel))
+                            pRozdziel = Mid(Wyraz, po + przes)
                         End If
                         Exit Do
                     End If
