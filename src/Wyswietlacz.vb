@@ -164,15 +164,16 @@ Public Class AclassCD5240
 End Class
 
 ''' <summary>
-''' Aclas CD 8, 2 x 16. Opens as WyswietlaczElzab does. WyslijLinie sends 0x0C clear, then both
-''' lines as one 32-character text, which the display wraps at column 16.
+''' Aclas CD 8, 2 x 16. Opens and clears (0x0C) as WyswietlaczElzab does. WyslijLinie clears, then
+''' sends both lines as one 32-character text, which the display wraps at column 16.
 ''' </summary>
 Public Class AclasCD8
   Inherits WyswietlaczElzab
 
   Public Overloads Function WyslijLinie(ByVal str As String) As Boolean
     If Not (Me.IsOpen()) Then Return False
-    Me.Write(ChrW(12) & str)
+    Me.Czysc()
+    Me.Write(str)
     Return True
   End Function
 End Class
