@@ -851,12 +851,14 @@ koniec:
     End Function
 
     ''' <summary>
-    ''' Runs once, 150 ms after load. With SysTray 1 it hides the form and shows the tray icon, and
-    ''' doing it here instead of in Load lets the form finish showing first.
+    ''' Runs once, 150 ms after load. With SysTray 1 it hides the form and shows the tray icon, with
+    ''' SysTray 2 it only hides the form; doing it here instead of in Load lets the form finish showing first.
     ''' </summary>
     Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Timer1.Tick
         If SysTray = 1 Then
             btn_ikona_Click(Nothing, Nothing)
+        ElseIf SysTray = 2 Then
+            Hide()
         End If
         Timer1.Enabled = False
         Timer1.Stop()

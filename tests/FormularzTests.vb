@@ -21,6 +21,15 @@ Public Class FormularzTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SysTrayTwoHidesTheFormWithoutTheTrayIconAfterTheStart()
+        Using f = Uruchom(NowyPlik(), Token(), "0", "2")
+            Czekaj(Function() Not f.Visible)
+            Assert.False(f.Visible)
+            Assert.False(f.NotifyIcon1.Visible)
+        End Using
+    End Sub
+
     ''' <summary>A long name is cut to fit beside the quantity (20 or 16 columns, or over Posnet's two lines), and price and value together are cut at the line's width.</summary>
     <Theory>
     <InlineData(0, "Kawa ziarnista e 1kg", "12345678,0012345678,")>
