@@ -3,10 +3,10 @@ Imports System.IO
 Public Module pPliki
 
     '   ŁĄCZENIE ŚCIEŻKI Z KATALOGAMI I NAZWĘ PLIKU
-    '   ze sprawdzeniem czy katalog już jest zakończony \
+    '   ze sprawdzeniem czy katalog już jest zakończony separatorem katalogów (Path.DirectorySeparatorChar)
     Public Function KatalogPlusNazwa(ByVal Katalog As String, ByVal Nazwa As String) As String
         Dim result As String = Katalog
-        If Mid(result, Len(result), 1) <> "\" Then result &= "\"
+        If Mid(result, Len(result), 1) <> Path.DirectorySeparatorChar Then result &= Path.DirectorySeparatorChar
         result &= Nazwa
         Return result
     End Function
@@ -52,7 +52,7 @@ Public Module pPliki
     Public Function FindFiles(ByRef path As String, ByVal mask As String, Optional ByVal fullPath As Boolean = False) As Collection
         Dim fileNames As Collection = New Collection()
         Dim actFile As String
-        If Mid(path, Len(path), 1) <> "\" Then path &= "\"
+        If Mid(path, Len(path), 1) <> IO.Path.DirectorySeparatorChar Then path &= IO.Path.DirectorySeparatorChar
 
         actFile = Dir(path & mask, FileAttribute.Normal)
         Do Until actFile = vbNullString

@@ -46,8 +46,17 @@ Public Class PomocniczeTests
 
     <Fact>
     Public Sub pPlikiRules()
-        Assert.Equal("c:\a\b.txt", KatalogPlusNazwa("c:\a", "b.txt"))
-        Assert.Equal("c:\a\b.txt", KatalogPlusNazwa("c:\a\", "b.txt"))
+        Dim z = Path.DirectorySeparatorChar
+        Assert.Equal(z & "a" & z & "b.txt", KatalogPlusNazwa(z & "a", "b.txt"))
+        Assert.Equal(z & "a" & z & "b.txt", KatalogPlusNazwa(z & "a" & z, "b.txt"))
+        ' FindFiles lists the files that fit the mask, with the folder when asked, and no folder.
+        Dim katalog = Path.GetDirectoryName(NowyPlik())
+        For Each nazwa In {"a.txt", "b.log", "c.txt"}
+            File.WriteAllText(Path.Combine(katalog, nazwa), "")
+        Next
+        Directory.CreateDirectory(Path.Combine(katalog, "d.txt"))
+        Dim oczekiwane = {Path.Combine(katalog, "a.txt"), Path.Combine(katalog, "c.txt")}
+        Assert.Equal(oczekiwane, FindFiles(katalog, "*.txt", True).Cast(Of String)().OrderBy(Function(n) n))
         Dim plik = NowyPlik()
         Assert.Equal(CByte(1), bCzyPlikIstnieje(plik))
         Assert.True(ZapiszDoPliku(plik, "a"))
