@@ -223,7 +223,7 @@ koniec:
             ' Closing the instance first makes each send start from a closed port.
             comCD720.Rozlacz()
             If comCD720.OpenPort(NrPortu, Predkosc, Parity.None, StopBits.One, 8, 250, Typ_Konwersji_CD7220) Then
-                If Asc(NazwaTowaru) = 0 And ilosc = 0 Then
+                If (NazwaTowaru = "" OrElse Asc(NazwaTowaru) = 0) And ilosc = 0 Then
                     line1 = ""
                 Else
                     ile = FormLiczby(ilosc, 6, True) & jednostka
@@ -438,7 +438,7 @@ koniec:
         Try
             comCD5240.Rozlacz()
             If comCD5240.OpenPort(NrPortu, Predkosc, Parity.None, StopBits.One, 8, 1000, Typ_Konwersji_CD5240) Then
-                If Asc(NazwaTowaru) = 0 And ilosc = 0 Then
+                If (NazwaTowaru = "" OrElse Asc(NazwaTowaru) = 0) And ilosc = 0 Then
                     line1 = ""
                 Else
                     ile = FormLiczby(ilosc, 6, True) & jednostka
@@ -604,7 +604,7 @@ koniec:
         Try
             dev.Rozlacz()
             If dev.OpenPort(NrPortu, Predkosc, Parity.None, StopBits.One, 8, 1000, T_TypKonwersji.Latin2) Then
-                If Asc(NazwaTowaru) = 0 And ilosc = 0 Then
+                If (NazwaTowaru = "" OrElse Asc(NazwaTowaru) = 0) And ilosc = 0 Then
                     line1 = ""
                 Else
                     ile = FormLiczby(ilosc, 6, True) & jednostka
@@ -619,7 +619,7 @@ koniec:
 
                 dev.Czysc()
                 WyswietlLinie(1, line1)
-                dev.WyslijLinie1(line1, False)
+                dev.WyslijLinie1(line1.PadRight(20), False)
                 WyswietlLinie(2, line2)
                 dev.WyslijLinie2(line2)
                 dev.Rozlacz()

@@ -24,6 +24,20 @@ Public Class ModeleTests
     End Sub
 
     <Theory>
+    <InlineData(0, "{1b}@{1b}QA{0d}{1b}QB4,99            0,00{0d}")>
+    <InlineData(2, "{1b}@{0c}{0b}{1b}QA{0d}{1b}QB4,99            0,00{0d}")>
+    <InlineData(6, "{1b}@{0c}{0b}{1b}U                    {0d}{1b}D4,99            0,00{0d}")>
+    Public Sub EmptyNameAndQuantityZeroClearTheFirstLine(ByVal typ As Integer, ByVal bajty As String)
+        Dim plik = NowyPlik()
+        Zapisz(plik, Port & ",9600,0", "", "4,99", "0", "0", "", "")
+        Using f = Uruchom(plik, Token(), CStr(typ))
+            Assert.Equal(B(bajty), Odebrane())
+            Assert.Equal("", f.lbl_linia1.Text)
+            Assert.Equal("", f.lbl_blad.Text.Trim())
+        End Using
+    End Sub
+
+    <Theory>
     <InlineData(0, "{1b}@{1b}QARAZEM        25,40z{88}{0d}{1b}QBRESZTA        0,60z{88}{0d}")>
     <InlineData(1, "{19}RAZEM        25,40z{88}{0a}{0c}RESZTA        0,60z{88}{0a}")>
     <InlineData(2, "{1b}@{0c}{0b}{1b}QARAZEM        25,40z{b3}{0d}{1b}QBRESZTA        0,60z{b3}{0d}")>
