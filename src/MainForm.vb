@@ -122,7 +122,7 @@ Friend Class MainForm
                 ' is stopped here and started again below with the new path and filter.
                 FileSystemWatcher1.EnableRaisingEvents = False
                 FileSystemWatcher1.Path = KatalogPliku
-                FileSystemWatcher1.Filter = NazwaPliku
+                FileSystemWatcher1.Filter = Path.GetFileName(SciezkaPliku)
                 FileSystemWatcher1.EnableRaisingEvents = True
             Else
                 MsgBox("Nie istnieje wskazany katalog." & vbNewLine & CudzySl(KatalogPliku, "'"))
@@ -866,7 +866,7 @@ koniec:
 
 
     Private Sub FileSystemWatcher1_Changed(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles FileSystemWatcher1.Changed
-        If String.Compare(e.Name, NazwaPliku) = 0 Then DodajPlik(e.FullPath, 2)
+        If String.Compare(e.Name, NazwaPliku, True) = 0 Then DodajPlik(e.FullPath, 2)
     End Sub
 
     Private Sub FileSystemWatcher1_Created(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles FileSystemWatcher1.Created
@@ -875,7 +875,7 @@ koniec:
     End Sub
 
     Private Sub FileSystemWatcher1_Renamed(ByVal sender As Object, ByVal e As System.IO.RenamedEventArgs) Handles FileSystemWatcher1.Renamed
-        If String.Compare(e.Name, NazwaPliku) = 0 Then DodajPlik(e.FullPath, 3)
+        If String.Compare(e.Name, NazwaPliku, True) = 0 Then DodajPlik(e.FullPath, 3)
     End Sub
 
 

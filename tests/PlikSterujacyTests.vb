@@ -3,9 +3,11 @@ Imports wyswietlacz
 
 ''' <summary>How the control file is picked up, read and deleted, and its error paths.</summary>
 Public Class PlikSterujacyTests
-    <Fact>
-    Public Sub DroppedFileIsRenamedReadDeletedShownAndLogged()
-        Dim plik = NowyPlik()
+    <Theory>
+    <InlineData("PLIK.TXT")>
+    <InlineData("plik.txt")>
+    Public Sub DroppedFileIsRenamedReadDeletedShownAndLogged(ByVal nazwa As String)
+        Dim plik = Path.Combine(Path.GetDirectoryName(NowyPlik()), nazwa)
         Using f = Uruchom(plik, Token(), "1")
             Upusc(plik, Port & ",9600,0", "Chleb", "3,50", "7", "2", "szt", "7")
             Czekaj(Function() f.lbl_linia2.Text.Trim() <> "")
@@ -15,7 +17,7 @@ Public Class PlikSterujacyTests
             Assert.Equal(B("{19}Chleb           2szt{0a}{0c}3,50            7,00{0a}"), Odebrane())
             Assert.Empty(Directory.GetFiles(Path.GetDirectoryName(plik)))
             Dim log = Path.Combine(Path.GetDirectoryName(GetType(MainForm).Assembly.Location), Date.Now.ToString("yyyy\-MM\-dd") & ".txt")
-            Assert.Contains(vbTab & "DodajPlik" & vbTab & plik & " -> " & Path.Combine(Path.GetDirectoryName(plik), "0_PLIK.TXT"), File.ReadAllText(log))
+            Assert.Contains(vbTab & "DodajPlik" & vbTab & plik & " -> " & Path.Combine(Path.GetDirectoryName(plik), "0_" & nazwa), File.ReadAllText(log))
         End Using
     End Sub
 
