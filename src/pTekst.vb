@@ -28,9 +28,9 @@ Public Module pTekst
         Dim pozycja As Integer
         WytnijDoZnaku = ""
         dsz = Len(Do_znaku)
-        For pozycja = 1 To Len(nazwa) - dsz
+        For pozycja = 1 To Len(nazwa) - dsz + 1
             If Mid(nazwa, pozycja, dsz) = Do_znaku Then
-                WytnijDoZnaku = Mid(nazwa, 1, pozycja - dsz)
+                WytnijDoZnaku = Mid(nazwa, 1, pozycja - 1)
                 Exit For
             End If
         Next pozycja

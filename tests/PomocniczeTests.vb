@@ -19,6 +19,9 @@ Public Class PomocniczeTests
         Assert.Equal("", pRozdziel(tekst, 4, vbCrLf))
         Assert.Equal("", pRozdziel(tekst, 0, vbCrLf))
         Assert.Equal("1", pRozdziel("7,9600,1", 3, ","))
+        ' WytnijDoZnaku gives the text before the separator, of any length and at the very end too.
+        Assert.Equal("ab", WytnijDoZnaku("ab::cd", "::"))
+        Assert.Equal("abc", WytnijDoZnaku("abc,", ","))
         ' FormLiczby rounds, and drops trailing zeros only when asked.
         Assert.Equal("2", FormLiczby(2, 6, True))
         Assert.Equal("1,5", FormLiczby(1.5, 6, True))
