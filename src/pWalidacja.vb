@@ -204,7 +204,7 @@ Public Module pWalidacja
 
     Public Function IleMiliSek(ByVal d As Date) As Double
         '   Dla daty 00:00 przyjmuje 0
-        Return CLng(0 + d.Second + d.Minute * 60 + d.Hour * 3600 + d.Millisecond / 1000)
+        Return 0 + d.Second + d.Minute * 60 + d.Hour * 3600 + d.Millisecond / 1000
     End Function
 
     Public Function LiczbaStr(ByVal liczba As Double) As String

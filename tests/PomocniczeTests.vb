@@ -45,6 +45,7 @@ Public Class PomocniczeTests
         Assert.Equal(2.34, Zaokr(2.344, 2))
         Dim teraz = Date.Now
         Assert.InRange(IleSekund() - (teraz.Hour * 3600 + teraz.Minute * 60 + teraz.Second), 0, 1)
+        Assert.Equal(3723.25, IleMiliSek(New Date(2026, 12, 16, 1, 2, 3, 250)))
     End Sub
 
     <Fact>
