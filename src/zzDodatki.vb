@@ -23,7 +23,7 @@ Public Module zzDodatki
                 ret &= Chr(zn)
             End If
         Next
-        If str <> ret Then
+        If str <> "" Then
             Return ret
         Else
             Return 0

@@ -73,10 +73,11 @@ Public Class PomocniczeTests
     <Fact>
     Public Sub zzDodatkiRules()
         Assert.Equal("1.5", NaLiczbe("1,5"))
-        ' Keeps digits and the first decimal mark; text with nothing to remove gives 0.
+        ' Keeps digits and the first decimal mark; a clean number stays, and empty text gives 0.
         Assert.Equal("12.5", TekstNaLiczbe("12,5 zł"))
         Assert.Equal("1.23", TekstNaLiczbe("1,2,3"))
-        Assert.Equal(0, TekstNaLiczbe("125"))
+        Assert.Equal("125", TekstNaLiczbe("125"))
+        Assert.Equal(0, TekstNaLiczbe(""))
         Assert.True(ValidacjaLuhn("79927398713"))
         Assert.False(ValidacjaLuhn("79927398710"))
     End Sub
