@@ -68,9 +68,10 @@ Public Module pPliki
     Public Function ZapiszDoPliku(ByVal Sciezka As String, ByVal bufor As String, Optional ByVal dopisac As Boolean = False) As Boolean
         Dim Result As Boolean
         Try
-            Dim objWriter As New System.IO.StreamWriter(Sciezka, dopisac)
-            objWriter.Write(bufor)
-            objWriter.Close()
+            Using objWriter As New System.IO.StreamWriter(Sciezka, dopisac)
+                objWriter.Write(bufor)
+                objWriter.Close()
+            End Using
             Result = True
         Catch ex As Exception
             Result = False
