@@ -98,7 +98,7 @@ Friend Class MainForm
                     Dymek = StrNaLng(n_z(My.Application.CommandLineArgs(4), ""))
                 End If
 
-                NazwaPliku = UCase(Path.GetFileName(SciezkaPliku))
+                NazwaPliku = Path.GetFileName(SciezkaPliku)
                 KatalogPliku = Path.GetDirectoryName(SciezkaPliku)
             End If
             Dim iSekund As Long = pWalidacja.IleSekund
@@ -122,7 +122,7 @@ Friend Class MainForm
                 ' is stopped here and started again below with the new path and filter.
                 FileSystemWatcher1.EnableRaisingEvents = False
                 FileSystemWatcher1.Path = KatalogPliku
-                FileSystemWatcher1.Filter = Path.GetFileName(SciezkaPliku)
+                FileSystemWatcher1.Filter = NazwaPliku
                 FileSystemWatcher1.EnableRaisingEvents = True
             Else
                 MsgBox("Nie istnieje wskazany katalog." & vbNewLine & CudzySl(KatalogPliku, "'"))
