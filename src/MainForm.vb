@@ -1,9 +1,6 @@
 Imports System.IO.Ports
-Imports pDane
-Imports pWindows
 Imports System.IO
 Imports System.ComponentModel
-Imports FunkcjePomocnicze
 
 ''' <summary>
 ''' Tray helper that watches one control file and shows its product or change lines on the selected
