@@ -78,7 +78,6 @@ Public Module pTekst
         Dim ile As Integer
         Dim i As Integer
         Dim po As Integer
-        Dim pk As Integer
         Dim przes As Integer
         pRozdziel = ""
         If ktory <> 0 Then
