@@ -11,7 +11,7 @@ Friend Class MainForm
     Dim SciezkaPliku As String = ""
     Dim NazwaPliku As String = ""
     Dim KatalogPliku As String = ""
-    Dim UchwytAccessa As Integer
+    Dim NrTypuWyswietlacza As Integer
     ''' <summary>
     ''' These conversion types are passed to OpenPort, and the CD7220 value also decides whether
     ''' WyswietlLinie converts the form text.
@@ -86,8 +86,8 @@ Friend Class MainForm
                 Tekst = My.Application.CommandLineArgs.Count
                 SciezkaPliku = n_z(My.Application.CommandLineArgs(0), "")
                 token = StrNaLng(n_z(My.Application.CommandLineArgs(1), ""))
-                UchwytAccessa = StrNaLng(n_z(My.Application.CommandLineArgs(2), 0))
-                If UchwytAccessa <> 0 Then TypWyswietlacza = CType(UchwytAccessa, TypWyswietlaczaEnum)
+                NrTypuWyswietlacza = StrNaLng(n_z(My.Application.CommandLineArgs(2), 0))
+                If NrTypuWyswietlacza <> 0 Then TypWyswietlacza = CType(NrTypuWyswietlacza, TypWyswietlaczaEnum)
                 If My.Application.CommandLineArgs.Count > 3 Then
                     SysTray = StrNaLng(n_z(My.Application.CommandLineArgs(3), ""))
                 End If
