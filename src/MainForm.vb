@@ -22,7 +22,7 @@ Friend Class MainForm
     Const GDEBUG As Boolean = False
     Private NrDlaPliku As Long = 0
 
-    Dim comCD720 As cd7220
+    Dim comCD7220 As cd7220
     Dim comElzabOM As WyswietlaczElzab
     Dim comCD5240 As AclassCD5240
     Dim comACLASCD8 As AclasCD8
@@ -44,7 +44,7 @@ Friend Class MainForm
     Dim TowIlosc As Double = 0
     Dim DokRazem As Double = 0
     Private Sub Form1_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-        comCD720.Rozlacz()
+        comCD7220.Rozlacz()
         comElzabOM.Rozlacz()
         comCD5240.Rozlacz()
         comACLASCD8.Rozlacz()
@@ -58,7 +58,7 @@ Friend Class MainForm
         InitializeComponent()
         ' If any device object cannot be created, the error is logged and the program exits.
         Try
-            comCD720 = New cd7220
+            comCD7220 = New cd7220
             comElzabOM = New WyswietlaczElzab
             comCD5240 = New AclassCD5240
             comACLASCD8 = New AclasCD8
@@ -218,8 +218,8 @@ koniec:
         Try
             ' The port is opened and closed for each message, so it is never held between files.
             ' Closing the instance first makes each send start from a closed port.
-            comCD720.Rozlacz()
-            If comCD720.OpenPort(NrPortu, Predkosc, Parity.None, StopBits.One, 8, 250, Typ_Konwersji_CD7220) Then
+            comCD7220.Rozlacz()
+            If comCD7220.OpenPort(NrPortu, Predkosc, Parity.None, StopBits.One, 8, 250, Typ_Konwersji_CD7220) Then
                 If (NazwaTowaru = "" OrElse Asc(NazwaTowaru) = 0) And ilosc = 0 Then
                     line1 = ""
                 Else
@@ -240,11 +240,11 @@ koniec:
                 If line2.Length > 20 Then line2 = Mid(line2, 1, 20)
 
                 WyswietlLinie(1, line1)
-                comCD720.WyslijLinie1(line1, False)
+                comCD7220.WyslijLinie1(line1, False)
                 WyswietlLinie(2, line2)
-                comCD720.WyslijLinie2(line2)
+                comCD7220.WyslijLinie2(line2)
 
-                comCD720.Rozlacz()
+                comCD7220.Rozlacz()
             Else
                 WypiszBlad("Brak połączenia z portem COM" & NrPortu)
             End If
@@ -253,7 +253,7 @@ koniec:
             If FP.LogSerwis Then FP.ZapiszLogApp("WyswietlTowar_cd7220", ex.ToString)
             WypiszBlad("Wystąpił błąd: " & ex.Message)
             Try
-                comCD720.Rozlacz()
+                comCD7220.Rozlacz()
             Catch ex2 As Exception
             End Try
         End Try
@@ -263,8 +263,8 @@ koniec:
         Dim line2 As String = ""
         Dim ile As String
         Try
-            comCD720.Rozlacz()
-            If comCD720.OpenPort(NrPortu, Predkosc, Parity.None, StopBits.One, 8, 250, Typ_Konwersji_CD7220) Then
+            comCD7220.Rozlacz()
+            If comCD7220.OpenPort(NrPortu, Predkosc, Parity.None, StopBits.One, 8, 250, Typ_Konwersji_CD7220) Then
                 ile = FormLiczby(wartosc, 2, False) & "zł"
                 line1 = "RAZEM"
                 line1 = line1.PadRight(20 - Len(ile)) & ile
@@ -272,17 +272,17 @@ koniec:
                 line2 = "RESZTA"
                 line2 = line2.PadRight(20 - Len(ile)) & ile
                 WyswietlLinie(1, line1)
-                comCD720.WyslijLinie1(line1, False)
+                comCD7220.WyslijLinie1(line1, False)
                 WyswietlLinie(2, line2)
-                comCD720.WyslijLinie2(line2)
-                comCD720.Rozlacz()
+                comCD7220.WyslijLinie2(line2)
+                comCD7220.Rozlacz()
 
             End If
         Catch ex As Exception
             If FP.LogSerwis Then FP.ZapiszLogApp("WyswietlReszte_cd7220", ex.ToString)
             WypiszBlad("Wystąpił błąd: " & ex.Message)
             Try
-                comCD720.Rozlacz()
+                comCD7220.Rozlacz()
             Catch ex2 As Exception
             End Try
         End Try
