@@ -384,7 +384,7 @@ koniec:
 
                 WyswietlLinie(1, line1)
                 WyswietlLinie(2, line2)
-                comACLASCD8.WyslijLinie(line1.PadRight(16, Convert.ToChar(32)) & line2)
+                comACLASCD8.WyslijLinie(line1.PadRight(16) & line2)
                 comACLASCD8.Rozlacz()
             Else
                 WypiszBlad("Brak połączenia z portem COM" & NrPortu)
@@ -414,7 +414,7 @@ koniec:
                 line2 = line2.PadRight(16 - Len(ile)) & ile
                 WyswietlLinie(1, line1)
                 WyswietlLinie(2, line2)
-                comACLASCD8.WyslijLinie(line1.PadRight(16, Convert.ToChar(32)) & line2)
+                comACLASCD8.WyslijLinie(line1.PadRight(16) & line2)
                 comACLASCD8.Rozlacz()
             End If
         Catch ex As Exception
@@ -727,11 +727,9 @@ koniec:
         WypiszBlad("")
 
         Try
-            Dim ff As String
             Dim pa As String
             Dim NazwaPliku2 As String
             pa = Path.GetDirectoryName(Sciezka_Do_Pliku)
-            ff = Path.GetFileName(Sciezka_Do_Pliku)
             NazwaPliku2 = Path.Combine(pa, CStr(NrDlaPliku) & "_" & Path.GetFileName(Sciezka_Do_Pliku))
             If File.Exists(NazwaPliku2) Then File.Delete(NazwaPliku2)
             If FP.LogSerwis() Then FP.ZapiszLogApp("DodajPlik", Sciezka_Do_Pliku & " -> " & NazwaPliku2)
@@ -780,7 +778,7 @@ koniec:
             Dim tekst As String = BytesToChar(paBajty)
             Dim p As Byte = 0
             Dim pozycja As String
-            p += CByte(1)
+            p += 1
             pozycja = pRozdziel(tekst, p, vbNewLine)
             ' NrPortu and Wyswiet are Byte, so values above 255 overflow on assignment and the
             ' catch below reports the error.
@@ -788,27 +786,27 @@ koniec:
             Predkosc = StrNaLng(pRozdziel(pozycja, 2, ","))
             Wyswiet = StrNaLng(pRozdziel(pozycja, 3, ",")) 'uaktualnianie kwoty reszty
 
-            p += CByte(1)
+            p += 1
             pozycja = pRozdziel(tekst, p, vbNewLine)
             TowNazwa = pozycja
 
-            p += CByte(1)
+            p += 1
             pozycja = pRozdziel(tekst, p, vbNewLine)
             TowCena = StrNaDbl(pozycja)
 
-            p += CByte(1)
+            p += 1
             pozycja = pRozdziel(tekst, p, vbNewLine)
             TowRazem = StrNaDbl(pozycja)
 
-            p += CByte(1)
+            p += 1
             pozycja = pRozdziel(tekst, p, vbNewLine)
             TowIlosc = StrNaDbl(pozycja)
 
-            p += CByte(1)
+            p += 1
             pozycja = pRozdziel(tekst, p, vbNewLine)
             TowJedn = pozycja
 
-            p += CByte(1)
+            p += 1
             pozycja = pRozdziel(tekst, p, vbNewLine)
             ' The seventh line may be absent, and the document total is then 0.
             If Not String.IsNullOrEmpty(pozycja) Then
