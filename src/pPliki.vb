@@ -13,8 +13,7 @@ Public Module pPliki
 
     '   POBIERANIE KATALOGU ZE ŚCIEŻKI (STRUKTURA KATALOGÓW)
     Public Function bKatalog(ByVal Sciezka As String) As String
-        Dim z As String = Path.GetDirectoryName(Sciezka)
-        Return z
+        Return Path.GetDirectoryName(Sciezka)
     End Function
 
     '   POBIERANIE NAZWY PLIKU ZE ŚCIEŻKI
@@ -36,8 +35,7 @@ Public Module pPliki
 
     '   ROZSZERZENIE PLIKU
     Public Function bRozszerzeniePliku(ByVal Sciezka As String) As String
-        Dim z As String = Path.GetExtension(Sciezka)
-        Return z
+        Return Path.GetExtension(Sciezka)
     End Function
 
     '   CZY PLIK ISTNIEJE?
