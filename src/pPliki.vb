@@ -68,7 +68,6 @@ Public Module pPliki
         Try
             Using objWriter As New System.IO.StreamWriter(Sciezka, dopisac)
                 objWriter.Write(bufor)
-                objWriter.Close()
             End Using
             Result = True
         Catch ex As Exception
